@@ -2917,9 +2917,8 @@ Public Class DeviceClass
     Public Sub dvMISC_Clear(ByVal MISC As HomeSeerAPI.Enums.dvMISC)
 
         ' Writes and records only when the bit was set. Example: 0x1003 clearing 0x1 gives 0x1002
-        ' and records "Misc"; clearing 0x4 changes nothing. CInt raises OverflowException when the
-        ' result has bit 31 set, because it exceeds Int32.MaxValue.
-        If CInt(mvarmisc And Not MISC) <> mvarmisc Then
+        ' and records "Misc"; clearing 0x4 changes nothing.
+        If (mvarmisc And Not MISC) <> mvarmisc Then
             mvarmisc = mvarmisc And Not MISC
             ChangedSetting("Misc")
         End If
@@ -3237,7 +3236,7 @@ Public Class DeviceClass
                                         ' are found, this device ends with several entries, and
                                         ' the Child check further down turns it into Parent_Root
                                         ' in this same call.
-                                        If Me.mvarAssDevs.Contains(dev.HSRef) = False Then
+                                        If Me.HSAssociatedDevices.Contains(dev.HSRef) = False Then
                                             Me.HSAssociatedDevice_Add(dev.HSRef)
                                             WriteMon("DEV-FEA FIX", "Device " & dev.HSRef.ToString & " has been added to us as a device reference in associated features")
                                         End If
