@@ -903,7 +903,7 @@ Public Class DeviceClass
                     ' action.
                     hs.DeviceProperty_Int(mvarref, HomeSeerAPI.Enums.eDeviceProperty.AssociatedDevices_ClearAll, dvRef)
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
             End If
@@ -1006,7 +1006,7 @@ Public Class DeviceClass
                 Try
                     hs.DeviceProperty_Int(mvarref, HomeSeerAPI.Enums.eDeviceProperty.AssociatedDevices_Remove, dvRef)
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
             End If
@@ -3354,7 +3354,7 @@ Public Class DeviceClass
                     If associatedRef > 0 Then
                         Dim associatedDevice = GetDeviceByRef(associatedRef)
                         'Double check against the associated device's associated features
-                        If associatedDevice.HSAssociatedDevices IsNot Nothing AndAlso associatedDevice.HSAssociatedDevices.Count > 0 AndAlso associatedDevice.HSAssociatedDevices.Contains(Me.HSRef) Then
+                        If associatedDevice IsNot Nothing AndAlso associatedDevice.HSAssociatedDevices IsNot Nothing AndAlso associatedDevice.HSAssociatedDevices.Count > 0 AndAlso associatedDevice.HSAssociatedDevices.Contains(Me.HSRef) Then
                             'There's an association back here, because this is a single associated thing, this device is a legacy device
                             'This means we're MEANT to be a feature mixed with device it would seem, this means this device only has ONE control
                             If associatedDevice.HSRelationshipRaw = HomeSeerAPI.Enums.eRelationship.Parent_Root Then
@@ -3389,12 +3389,12 @@ Public Class DeviceClass
                     Dim mustBeFeature As Boolean = True
                     ' mustBeFeature starts True. The first associated device whose list holds only
                     ' this HSRef sets it True and stops the loop. A device with zero or several
-                    ' entries sets it False. A device with one entry naming another ref leaves it
-                    ' unchanged. Examples of the associated devices' lists: [7],[this] gives True;
-                    ' [],[7] gives False; [7],[8] gives True.
+                    ' entries, or one that is not in the device list, sets it False. A device with
+                    ' one entry naming another ref leaves it unchanged. Examples of the associated
+                    ' devices' lists: [7],[this] gives True; [],[7] gives False; [7],[8] gives True.
                     For Each ref As Integer In mvarAssDevs
                         Dim associated = GetDeviceByRef(ref)
-                        If associated.HSAssociatedDevices IsNot Nothing AndAlso associated.HSAssociatedDevices.Count = 1 Then
+                        If associated IsNot Nothing AndAlso associated.HSAssociatedDevices IsNot Nothing AndAlso associated.HSAssociatedDevices.Count = 1 Then
                             If associated.HSAssociatedDevices(0) = Me.HSRef Then
                                 mustBeFeature = True
                                 Exit For

@@ -114,6 +114,16 @@ Public Class RelationshipTests
         AddDevice(132, eRelationship.Child)
         Repair(notParent)
         Assert.Equal(eRelationship.Standalone, notParent.HSRelationshipRaw)
+
+        ' An associated device that is no longer in the list does not list this one back.
+        Dim stale As DeviceClass = AddDevice(140, eRelationship.Standalone, 141)
+        Assert.DoesNotContain("Error", Repair(stale))
+        Assert.Equal(0, stale.HSAssociatedDevices_Count)
+
+        Dim partlyDeleted As DeviceClass = AddDevice(150, eRelationship.Standalone, 151, 152)
+        AddDevice(152, eRelationship.Child, 150)
+        Assert.DoesNotContain("Error", Repair(partlyDeleted))
+        Assert.Equal(eRelationship.Parent_Root, partlyDeleted.HSRelationshipRaw)
     End Sub
 
     <Fact>
