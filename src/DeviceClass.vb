@@ -897,15 +897,8 @@ Public Class DeviceClass
             If hs Is Nothing Then
                 'running in homeseer (hs is null)
             Else
-                Try
-                    Dim dvRef As Integer
-                    ' dvRef is never assigned, so 0 is sent. The property code selects the clear
-                    ' action.
-                    hs.DeviceProperty_Int(mvarref, HomeSeerAPI.Enums.eDeviceProperty.AssociatedDevices_ClearAll, dvRef)
-                Catch ex As Exception
-                    Throw
-                End Try
-
+                ' 0 is sent. The property code selects the clear action.
+                hs.DeviceProperty_Int(mvarref, HomeSeerAPI.Enums.eDeviceProperty.AssociatedDevices_ClearAll, 0)
             End If
         End If
     End Sub
@@ -1003,12 +996,7 @@ Public Class DeviceClass
             If hs Is Nothing Then
                 'running in homeseer (hs is null)
             Else
-                Try
-                    hs.DeviceProperty_Int(mvarref, HomeSeerAPI.Enums.eDeviceProperty.AssociatedDevices_Remove, dvRef)
-                Catch ex As Exception
-                    Throw
-                End Try
-
+                hs.DeviceProperty_Int(mvarref, HomeSeerAPI.Enums.eDeviceProperty.AssociatedDevices_Remove, dvRef)
             End If
         End If
     End Sub
@@ -1746,10 +1734,9 @@ Public Class DeviceClass
         End Get
         Set(ByVal value As String)
             If value Is Nothing Then value = ""
-            Dim intT As String = value
             ' Records only when the name differs, so repeated assignments do not add changes.
-            If mvarname <> intT Then
-                mvarname = intT
+            If mvarname <> value Then
+                mvarname = value
                 ChangedSetting("Name")
             End If
         End Set
@@ -2203,8 +2190,7 @@ Public Class DeviceClass
     ''' <remarks></remarks>
     Public Property SortCode() As String
         Get
-            Dim s As String = mvarSortCode
-            Return s
+            Return mvarSortCode
         End Get
         Set(ByVal Value As String)
             mvarSortCode = Value
@@ -2219,8 +2205,7 @@ Public Class DeviceClass
     ''' <remarks></remarks>
     Public Property SortString() As String
         Get
-            Dim s As String = mvarSortString
-            Return s
+            Return mvarSortString
         End Get
         Set(ByVal Value As String)
             mvarSortString = Value
@@ -2235,8 +2220,7 @@ Public Class DeviceClass
     ''' <remarks></remarks>
     Public Property SortTime() As String
         Get
-            Dim s As String = mvarSortTime
-            Return s
+            Return mvarSortTime
         End Get
         Set(ByVal Value As String)
             mvarSortTime = Value
@@ -2343,8 +2327,7 @@ Public Class DeviceClass
 
     Public Property HSUserNote() As String
         Get
-            Dim s As String = mvarUserNote
-            Return s
+            Return mvarUserNote
         End Get
         Set(ByVal Value As String)
             ' Nothing becomes "" before comparing, so clearing the note records only when it held
@@ -2368,19 +2351,16 @@ Public Class DeviceClass
         Get
             If Local() Then
                 'running in homeseer
-                Dim s As String = mvarUserNote
-                Return s
+                Return mvarUserNote
             Else
                 If hs Is Nothing Then
                     'running in homeseer (hs is null)
-                    Dim s As String = mvarUserNote
-                    Return s
+                    Return mvarUserNote
                 Else
                     Try
                         Return GetDev(mvarref, hs).UserNote(Nothing)
                     Catch ex As Exception
-                        Dim s As String = mvarUserNote
-                        Return s
+                        Return mvarUserNote
                     End Try
                 End If
 
@@ -2408,8 +2388,7 @@ Public Class DeviceClass
 
     Public Property HSUserAccess() As String
         Get
-            Dim s As String = mvarUserAccess
-            Return s
+            Return mvarUserAccess
         End Get
         Set(ByVal Value As String)
             ' Nothing becomes "" here, unlike UserAccess(hs), which uses "Any".
@@ -2435,19 +2414,16 @@ Public Class DeviceClass
         Get
             If Local() Then
                 'running in homeseer
-                Dim s As String = mvarUserAccess
-                Return s
+                Return mvarUserAccess
             Else
                 If hs Is Nothing Then
                     'running in homeseer (hs is null)
-                    Dim s As String = mvarUserAccess
-                    Return s
+                    Return mvarUserAccess
                 Else
                     Try
                         Return GetDev(mvarref, hs).UserAccess(Nothing)
                     Catch ex As Exception
-                        Dim s As String = mvarUserAccess
-                        Return s
+                        Return mvarUserAccess
                     End Try
                 End If
 
