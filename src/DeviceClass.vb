@@ -915,17 +915,17 @@ Public Class DeviceClass
             If mvarAssDevs Is Nothing Then Return ""
             If mvarAssDevs.Count < 1 Then Return ""
 
-            Dim strT As String = ""
+            Dim csv As String = ""
             For Each i As Integer In mvarAssDevs
-                If String.IsNullOrEmpty(strT.Trim) Then
-                    strT = i.ToString
+                If String.IsNullOrEmpty(csv.Trim) Then
+                    csv = i.ToString
                 Else
                     ' Example: entries 5, 12, 40 give "5,12,40". An empty or Nothing list gives
                     ' "".
-                    strT = strT & "," & i.ToString
+                    csv = csv & "," & i.ToString
                 End If
             Next
-            Return strT
+            Return csv
 
         End Get
     End Property
@@ -1794,9 +1794,9 @@ Public Class DeviceClass
             If value Is Nothing Then value = ""
             ' Leading and trailing spaces are removed before comparing, so "  Kitchen " is stored
             ' as "Kitchen" and equal text records nothing.
-            Dim intT As String = value.Trim
-            If mvarlocation <> intT Then
-                mvarlocation = intT
+            Dim trimmed As String = value.Trim
+            If mvarlocation <> trimmed Then
+                mvarlocation = trimmed
                 ChangedSetting("Location")
             End If
         End Set
@@ -1854,9 +1854,9 @@ Public Class DeviceClass
         End Get
         Set(ByVal value As String)
             If value Is Nothing Then value = ""
-            Dim intT As String = value.Trim
-            If mvarlocation2 <> intT Then
-                mvarlocation2 = intT
+            Dim trimmed As String = value.Trim
+            If mvarlocation2 <> trimmed Then
+                mvarlocation2 = trimmed
                 ChangedSetting("Location2")
 
             End If
@@ -2732,55 +2732,55 @@ Public Class DeviceClass
                 ' Null or empty input leaves the existing pairs untouched.
                 If StringIsNullOrEmpty(Value) Then Exit Property
 
-                Dim a() As String = Split(Value, Chr(1))
-                Dim tempV As String
-                Dim tempS As String
-                Dim tempVS As HomeSeerAPI.VSVGPairs.VSPair
-                For i As Integer = 0 To UBound(a)
-                    If StringIsNullOrEmpty(a(i)) = False Then
+                Dim entries() As String = Split(Value, Chr(1))
+                Dim statusText As String
+                Dim valueText As String
+                Dim pair As HomeSeerAPI.VSVGPairs.VSPair
+                For i As Integer = 0 To UBound(entries)
+                    If StringIsNullOrEmpty(entries(i)) = False Then
                         ' Each entry has its own Try, so one malformed entry is skipped without
                         ' losing the rest.
                         Try
-                            tempV = MidString(a(i), 1, Chr(2))
-                            tempS = MidString(a(i), 2, Chr(2))
-                            If (tempV.Trim.StartsWith("~")) Then
+                            statusText = MidString(entries(i), 1, Chr(2))
+                            valueText = MidString(entries(i), 2, Chr(2))
+                            If (statusText.Trim.StartsWith("~")) Then
                                 'get matching pair
-                                Me.VSPairs.GetPairByValue(Val(tempS.Trim), HomeSeerAPI.ePairStatusControl.Status)
-                                tempVS = New HomeSeerAPI.VSVGPairs.VSPair(HomeSeerAPI.ePairStatusControl.Status)
-                                tempV = tempV.TrimStart(" "c)
+                                Me.VSPairs.GetPairByValue(Val(valueText.Trim), HomeSeerAPI.ePairStatusControl.Status)
+                                pair = New HomeSeerAPI.VSVGPairs.VSPair(HomeSeerAPI.ePairStatusControl.Status)
+                                statusText = statusText.TrimStart(" "c)
                                 ' Removes the leading "~" or "*" after any spaces before it.
-                                tempV = tempV.Substring(1)
-                            ElseIf (tempV.Trim.StartsWith("*")) Then
+                                statusText = statusText.Substring(1)
+                            ElseIf (statusText.Trim.StartsWith("*")) Then
                                 'get matching pair
-                                Me.VSPairs.GetPairByValue(Val(tempS.Trim), HomeSeerAPI.ePairStatusControl.Control)
-                                tempVS = New HomeSeerAPI.VSVGPairs.VSPair(HomeSeerAPI.ePairStatusControl.Control)
-                                tempV = tempV.TrimStart(" "c)
-                                tempV = tempV.Substring(1)
+                                Me.VSPairs.GetPairByValue(Val(valueText.Trim), HomeSeerAPI.ePairStatusControl.Control)
+                                pair = New HomeSeerAPI.VSVGPairs.VSPair(HomeSeerAPI.ePairStatusControl.Control)
+                                statusText = statusText.TrimStart(" "c)
+                                statusText = statusText.Substring(1)
                             Else
                                 'get matching pair
-                                Me.VSPairs.GetPairByValue(Val(tempS.Trim), HomeSeerAPI.ePairStatusControl.Both)
-                                tempVS = New HomeSeerAPI.VSVGPairs.VSPair(HomeSeerAPI.ePairStatusControl.Both)
+                                Me.VSPairs.GetPairByValue(Val(valueText.Trim), HomeSeerAPI.ePairStatusControl.Both)
+                                pair = New HomeSeerAPI.VSVGPairs.VSPair(HomeSeerAPI.ePairStatusControl.Both)
                             End If
                             ' A value containing "..." becomes a range. Example: value "1...99"
                             ' gives RangeStart 1, RangeEnd 99 and 0 status decimals. Val reads
                             ' leading digits and yields 0 for non-numeric text.
-                            If (tempS.Contains("...")) Then
-                                Dim rmin As Double = Val(MidString(tempS, 1, "...").Trim)
-                                Dim rmax As Double = Val(MidString(tempS, 2, "...").Trim)
-                                tempVS.PairType = HomeSeerAPI.VSVGPairs.VSVGPairType.Range
-                                tempVS.Status = tempV.Trim
-                                tempVS.RangeStart = rmin
-                                tempVS.RangeEnd = rmax
-                                tempVS.RangeStatusDecimals = 0
+                            If (valueText.Contains("...")) Then
+                                Dim rmin As Double = Val(MidString(valueText, 1, "...").Trim)
+                                Dim rmax As Double = Val(MidString(valueText, 2, "...").Trim)
+                                pair.PairType = HomeSeerAPI.VSVGPairs.VSVGPairType.Range
+                                pair.Status = statusText.Trim
+                                pair.RangeStart = rmin
+                                pair.RangeEnd = rmax
+                                pair.RangeStatusDecimals = 0
                             Else
-                                tempVS.PairType = HomeSeerAPI.VSVGPairs.VSVGPairType.SingleValue
-                                tempVS.Status = tempV.Trim
+                                pair.PairType = HomeSeerAPI.VSVGPairs.VSVGPairType.SingleValue
+                                pair.Status = statusText.Trim
                                 ' Example: value " 50 " gives 50. A value such as "abc" gives 0.
-                                tempVS.Value = Val(tempS.Trim)
+                                pair.Value = Val(valueText.Trim)
                             End If
                             ' Each parsed pair is stored through VSPairs.SetValue, whose getter
                             ' creates the collection if it is missing.
-                            Me.VSPairs.SetValue(tempVS)
+                            Me.VSPairs.SetValue(pair)
 
                         Catch ex As Exception
 
@@ -2974,7 +2974,7 @@ Public Class DeviceClass
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function HSGetParent() As DeviceClass
-        Dim dvThis As DeviceClass = Nothing
+        Dim parent As DeviceClass = Nothing
 
         ' A parent is returned only when there is exactly one associated device. No entries or
         ' several entries give Nothing.
@@ -2986,13 +2986,13 @@ Public Class DeviceClass
 
             ' Looks the parent up by "K" plus its ref, e.g. ref 42 uses key "K42". Any failure,
             ' including a failed cast, returns Nothing.
-            dvThis = CType(DeviceListSync("K" & mvarAssDevs(0).ToString), DeviceClass)
+            parent = CType(DeviceListSync("K" & mvarAssDevs(0).ToString), DeviceClass)
 
         Catch ex As Exception
-            dvThis = Nothing
+            parent = Nothing
         End Try
 
-        Return dvThis
+        Return parent
 
     End Function
 
@@ -3025,7 +3025,7 @@ Public Class DeviceClass
     ''' not rely on the order of the names.
     ''' </summary>
     Public Function ChangedSetting_Process() As String
-        Dim w As String = ""
+        Dim names As String = ""
 
         ' With nothing recorded, the time is still stamped and "" is returned.
         If SettingChanged_What.Count = 0 Then
@@ -3044,10 +3044,10 @@ Public Class DeviceClass
                         If String.IsNullOrEmpty(sWhat) Then Continue For
                         If String.IsNullOrEmpty(sWhat.Trim) Then Continue For
 
-                        If w.Length < 1 Then
-                            w = sWhat
+                        If names.Length < 1 Then
+                            names = sWhat
                         Else
-                            w = w & "," & sWhat
+                            names = names & "," & sWhat
                         End If
 
                     Catch ex As Exception
@@ -3068,8 +3068,8 @@ Public Class DeviceClass
 
         ' The time is stamped only when at least one name was returned. A set holding only blank
         ' names returns "" without a new time.
-        If w IsNot Nothing AndAlso w.Length > 0 Then SettingChanged_Time = Now
-        Return w
+        If names IsNot Nothing AndAlso names.Length > 0 Then SettingChanged_Time = Now
+        Return names
     End Function
 
     Public Function ChangedSetting_Count() As Integer
