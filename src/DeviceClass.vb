@@ -2482,7 +2482,7 @@ Public Class DeviceClass
 
         Try
 
-            If mvarSGPairs Is Nothing = False Then
+            If mvarSGPairs IsNot Nothing Then
                 If mvarSGPairs.Count > 0 Then
 
                     For Each p As StatusGraphic In mvarSGPairs
@@ -2507,7 +2507,7 @@ Public Class DeviceClass
 
         Try
 
-            If mvarSGPairs Is Nothing = False Then
+            If mvarSGPairs IsNot Nothing Then
                 If mvarSGPairs.Count > 0 Then
 
                     For Each p As StatusGraphic In mvarSGPairs
@@ -2534,7 +2534,7 @@ Public Class DeviceClass
 
         Try
 
-            If mvarSGPairs Is Nothing = False AndAlso sglist Is Nothing = False Then
+            If mvarSGPairs IsNot Nothing AndAlso sglist IsNot Nothing Then
                 For Each sg As StatusGraphic In sglist
                     ' Every item is treated as a range here, whatever its IsRange.
                     ' UpdateStatusGraphicControlUseForList is the variant that chooses by IsRange.
@@ -2553,7 +2553,7 @@ Public Class DeviceClass
 
         Try
             ' Nothing is done when the stored list is empty or Nothing, or when sglist is Nothing.
-            If mvarSGPairs Is Nothing = False AndAlso mvarSGPairs.Count > 0 AndAlso sglist Is Nothing = False Then
+            If mvarSGPairs IsNot Nothing AndAlso mvarSGPairs.Count > 0 AndAlso sglist IsNot Nothing Then
                 For Each sg As StatusGraphic In sglist
 
                     If sg.IsRange = True Then
@@ -2578,7 +2578,7 @@ Public Class DeviceClass
         Try
 
             ' Empties the list in place, so every reference to this list sees it empty.
-            If mvarSGPairs Is Nothing = False Then
+            If mvarSGPairs IsNot Nothing Then
                 mvarSGPairs.Clear()
             End If
 
@@ -2593,7 +2593,7 @@ Public Class DeviceClass
 
         Try
 
-            If mvarSGPairs Is Nothing = False Then
+            If mvarSGPairs IsNot Nothing Then
 
                 ' Removing inside For Each works only because the loop exits right after.
                 ' Continuing the enumeration after Remove would throw. Only the first match is
@@ -2618,7 +2618,7 @@ Public Class DeviceClass
 
         Try
 
-            If mvarSGPairs Is Nothing = False Then
+            If mvarSGPairs IsNot Nothing Then
 
                 For Each sg As StatusGraphic In mvarSGPairs
                     ' Matches on RangeMin alone. With ranges 0..10 and 0..50, only the one earlier
@@ -2650,7 +2650,7 @@ Public Class DeviceClass
             mvarSGPairs = Scheduler.Util.Devices.Graphics.GetStatusGraphicCollection(Me)
         End If
 
-        If mvarSGPairs Is Nothing = False Then
+        If mvarSGPairs IsNot Nothing Then
 
             For Each obj As StatusGraphic In mvarSGPairs
                 If obj.IsRange = False Then
